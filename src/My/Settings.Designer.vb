@@ -43,6 +43,14 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://maps.googleapis.com/maps/api/js?v=3.exp&sensor=false")>  _
+        Public ReadOnly Property MapsApiUrl() As String
+            Get
+                Return CType(Me("MapsApiUrl"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
