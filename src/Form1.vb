@@ -91,9 +91,9 @@ Public Class Form1
         Loop
         rdr.Close()
         ' Dropping to one row discards the previous table before it is sized to the file's line
-        ' count.
+        ' count, plus the grid's new row, which keeps no value.
         Me.dgvAddrs.RowCount = 1
-        dgvAddrs.RowCount = alist.Count
+        dgvAddrs.RowCount = alist.Count + 1
         For i As Integer = 0 To alist.Count - 1
             dgvAddrs.Rows(i).Cells(0).Value = alist(i)
         Next
