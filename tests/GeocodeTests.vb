@@ -2,9 +2,7 @@ Public Class GeocodeTests
     <Fact>
     Sub GeocodeFillsEachAddressSkipsBlankRowsAndMarksFailures()
         Using form As Form1 = Open()
-            form.dgvAddrs.RowCount = 4
-            form.dgvAddrs.Rows(0).Cells(0).Value = "500 Market St"
-            form.dgvAddrs.Rows(2).Cells(0).Value = "1 Nowhere Rd"
+            Fill(form, {"500 Market St"}, {}, {"1 Nowhere Rd"})
             form.txtCityState.Text = "San Francisco, CA"
             form.btnGeocode.PerformClick()
             Assert.False(form.btnClear.Enabled)
@@ -22,8 +20,7 @@ Public Class GeocodeTests
     <Fact>
     Sub ABlankFirstRowEndsTheRunWithoutARequest()
         Using form As Form1 = Open()
-            form.dgvAddrs.RowCount = 3
-            form.dgvAddrs.Rows(1).Cells(0).Value = "500 Market St"
+            Fill(form, {}, {"500 Market St"})
             form.txtCityState.Text = "San Francisco, CA"
             form.btnGeocode.PerformClick()
             Assert.False(Pump(Function() form.dgvAddrs.Rows(1).Cells(1).Value IsNot Nothing, 1))

@@ -9,6 +9,16 @@ Module Program
         Return form
     End Function
 
+    ''' <summary>Fills the grid with a row for each array of cell values, then the grid's new row.</summary>
+    Sub Fill(ByVal form As Form1, ByVal ParamArray rows As Object()())
+        form.dgvAddrs.RowCount = rows.Length + 1
+        For i As Integer = 0 To rows.Length - 1
+            For j As Integer = 0 To rows(i).Length - 1
+                form.dgvAddrs.Rows(i).Cells(j).Value = rows(i)(j)
+            Next
+        Next
+    End Sub
+
     Function GeocoderOf(ByVal form As Form1) As GoogleGeocoder
         Return CType(GetType(Form1).GetProperty("Geocoder", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(form), GoogleGeocoder)
     End Function

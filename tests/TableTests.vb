@@ -8,9 +8,7 @@ Public Class TableTests
         Dim file As String = NewFile()
         IO.File.WriteAllLines(file, {"1 First St", "", "3 Third St"})
         Using form As Form1 = Open()
-            form.dgvAddrs.RowCount = 6
-            form.dgvAddrs.Rows(0).Cells(1).Value = 1.5
-            form.dgvAddrs.Rows(4).Cells(0).Value = "old"
+            Fill(form, {"9 Old St", 1.5, 2.5}, {}, {}, {}, {"8 Old St"})
             AnswerDialog(file)
             form.btnLoad.PerformClick()
             Assert.Equal({"1 First St", "", "3 Third St", Nothing}, form.dgvAddrs.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
@@ -22,13 +20,7 @@ Public Class TableTests
     Sub SaveResultsWritesARowForEachAddress()
         Dim file As String = NewFile()
         Using form As Form1 = Open()
-            form.dgvAddrs.RowCount = 4
-            form.dgvAddrs.Rows(0).Cells(0).Value = "500 Market St, Suite 2"
-            form.dgvAddrs.Rows(0).Cells(1).Value = -122.5
-            form.dgvAddrs.Rows(0).Cells(2).Value = 37.75
-            form.dgvAddrs.Rows(2).Cells(0).Value = "1 Nowhere Rd"
-            form.dgvAddrs.Rows(2).Cells(1).Value = -9999.0
-            form.dgvAddrs.Rows(2).Cells(2).Value = -9999.0
+            Fill(form, {"500 Market St, Suite 2", -122.5, 37.75}, {}, {"1 Nowhere Rd", -9999.0, -9999.0})
             AnswerDialog(file)
             form.btnSave.PerformClick()
         End Using
@@ -38,9 +30,7 @@ Public Class TableTests
     <Fact>
     Sub ClearTableLeavesOneEmptyRow()
         Using form As Form1 = Open()
-            form.dgvAddrs.RowCount = 3
-            form.dgvAddrs.Rows(0).Cells(0).Value = "500 Market St"
-            form.dgvAddrs.Rows(0).Cells(1).Value = -122.5
+            Fill(form, {"500 Market St", -122.5, 37.75}, {})
             form.btnClear.PerformClick()
             Assert.Equal(1, form.dgvAddrs.RowCount)
             Assert.Null(form.dgvAddrs.Rows(0).Cells(0).Value)
