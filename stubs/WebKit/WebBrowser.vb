@@ -10,7 +10,6 @@ Imports System.Runtime.Remoting
 Imports System.Runtime.Remoting.Activation
 Imports System.Runtime.Remoting.Messaging
 Imports System.Runtime.Remoting.Proxies
-Imports System.Text.RegularExpressions
 Imports Mono.WebBrowser
 
 ''' <summary>The class that Mono.WebBrowser.Manager creates; EngineAttribute makes it an Engine.</summary>
