@@ -23,7 +23,7 @@ Public Class GoogleGeocoder
     End Property
 
     Public Sub New()
-        Dim flags As Long = 0
+        Dim flags As Integer = 0
         ' A nonzero return counts as connected. Offline, no page is loaded and the timer is never
         ' wired, so callers check InternetConnected before LocateAddress.
         If InternetGetConnectedState(flags, 0) Then
@@ -136,6 +136,6 @@ Public Class GoogleGeocoder
     End Function
 
     Private Declare Function InternetGetConnectedState Lib "wininet" ( _
-     ByRef dwflags As Long, ByVal dwReserved As Long) As Long
+     ByRef dwflags As Integer, ByVal dwReserved As Integer) As Integer
 
 End Class

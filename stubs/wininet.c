@@ -1,15 +1,16 @@
 /* Stand-in for the Windows DLL wininet, of which the program calls InternetGetConnectedState
    alone. Built as libwininet.so beside Geocoder.exe, where Mono finds it for the Declare.
    Connected when a network interface other than loopback is up, reported as a LAN (flag 2).
-   VB's Long is 64 bits, and dwflags is passed ByRef. */
+   As in Windows, the flags, the reserved value and the result are 32 bits, and dwflags is
+   passed ByRef. */
 #include <ifaddrs.h>
 #include <net/if.h>
 #include <stdint.h>
 
-int64_t InternetGetConnectedState(int64_t *dwflags, int64_t dwReserved)
+int32_t InternetGetConnectedState(uint32_t *dwflags, uint32_t dwReserved)
 {
     struct ifaddrs *list, *i;
-    int64_t connected = 0;
+    int32_t connected = 0;
     (void)dwReserved;
     *dwflags = 0;
     if (getifaddrs(&list) != 0)
