@@ -48,10 +48,11 @@ Public Class Form1
         Else
             Exit Sub
         End If
-        Geocoder.LocateAddress(addr & ", " & txtCityState.Text)
-        ' Clear stays disabled until the handler reaches the last row, so rows are not removed
-        ' while CurRow still points into them.
+        If Not Geocoder.LocateAddress(addr & ", " & txtCityState.Text) Then Exit Sub
+        ' Clear and Load Data stay disabled until the handler reaches the last row, so rows are not
+        ' removed or replaced while CurRow still points into them.
         btnClear.Enabled = False
+        btnLoad.Enabled = False
     End Sub
 
     ''' <summary>
@@ -72,7 +73,10 @@ Public Class Form1
             If addr IsNot Nothing Then addr = addr.Trim
         Loop
         If addr <> Nothing Then Geocoder.LocateAddress(addr & ", " & txtCityState.Text)
-        If CurRow = dgvAddrs.RowCount - 1 Then btnClear.Enabled = True
+        If CurRow = dgvAddrs.RowCount - 1 And addr = Nothing Then
+            btnClear.Enabled = True
+            btnLoad.Enabled = True
+        End If
     End Sub
 
     Private Sub btnLoad_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLoad.Click

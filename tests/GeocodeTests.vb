@@ -6,7 +6,9 @@ Public Class GeocodeTests
             form.txtCityState.Text = "San Francisco, CA"
             form.btnGeocode.PerformClick()
             Assert.False(form.btnClear.Enabled)
+            Assert.False(form.btnLoad.Enabled)
             Assert.True(Pump(Function() form.btnClear.Enabled))
+            Assert.True(form.btnLoad.Enabled)
             Dim rows As DataGridViewRowCollection = form.dgvAddrs.Rows
             Assert.Equal(-122.4023, CDbl(rows(0).Cells(1).Value), 6)
             Assert.Equal(37.7882, CDbl(rows(0).Cells(2).Value), 6)
