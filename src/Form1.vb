@@ -89,7 +89,6 @@ Public Class Form1
         If FileName = "" Then Exit Sub
         Dim alist As New ArrayList
         Dim rdr As New StreamReader(FileName)
-        Dim ctr As Integer = 0
         Do While rdr.EndOfStream = False
             alist.Add(rdr.ReadLine)
         Loop
