@@ -12,7 +12,7 @@ Public Class GoogleGeocoder
     ''' The initializer runs before New, so Clock_Tick is attached before ReportXY. Each tick reads
     ''' the coordinates before reporting them.
     ''' </summary>
-    Dim clock As Timer = MyTimer()
+    Dim clock As Timer = CreateClock()
     Dim xy() As Double
     Dim connected As Boolean = False
 
@@ -44,7 +44,7 @@ Public Class GoogleGeocoder
         If xy IsNot Nothing Then clock.Enabled = False
     End Sub
 
-    Private Function MyTimer() As Timer
+    Private Function CreateClock() As Timer
         Dim clock As New Timer
         AddHandler clock.Tick, AddressOf Clock_Tick
         Return clock
